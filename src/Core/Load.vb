@@ -21,10 +21,11 @@ Public Class Load
 #End Region
 
     ''' <summary>
-    ''' Adds seven columns, then one row per saved entry. Item names other than the four handled
-    ''' here are ignored.
+    ''' Replaces the columns with seven, then adds one row per saved entry. Item names other than
+    ''' the four handled here are ignored.
     ''' </summary>
     Public Shared Sub ListView(ByVal ListView As ListView, ByVal Load As File.FileStructure)
+        ListView.Columns.Clear()
         ListView.Columns.Add(NAME, 200, HorizontalAlignment.Left)
         ListView.Columns.Add(IP, 80, HorizontalAlignment.Left)
         ListView.Columns.Add(PORT, 40, HorizontalAlignment.Left)
