@@ -241,10 +241,9 @@ Public Class FileFormatexception
     Inherits Exception
     Dim sMessage As String
     ''' <summary>
-    ''' Hides Exception.Message. The text passed in is only seen through a FileFormatexception-typed
-    ''' reference.
+    ''' Overrides Exception.Message, so the text passed in is seen through any Exception reference.
     ''' </summary>
-    Public ReadOnly Property Message
+    Public Overrides ReadOnly Property Message As String
         Get
             Return sMessage
         End Get
