@@ -354,7 +354,7 @@ Public Class MainForm
     Core.Worker.Cancel = False
 
     SetTestButtons(True)
-    UpdateStatus("Complete", False)
+    UpdateStatus("Complete", True)
     T_ResetProgress.Start()
 
   End Sub
