@@ -145,8 +145,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub ImportIntoALoadedList()
-        Dim rdm As String = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(rdm, RuleTests.Rdm)
+        Dim rdm As String = RuleTests.Temp(RuleTests.Rdm)
         WithForm(Entry("web", 80),
             Sub(f)
                 ' As B_Import_Click does once the file is chosen.

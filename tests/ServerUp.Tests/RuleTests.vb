@@ -19,7 +19,7 @@ Public Class RuleTests
         "<Connection>" & vbCrLf & "<ConnectionType>WebBrowser</ConnectionType>" & vbCrLf & "<Name>web2</Name>" & vbCrLf & "<Group>g</Group>" & vbCrLf & "<Url>127.0.0.5</Url>" & vbCrLf & "</Connection>" & vbCrLf &
         "</ArrayOfConnection>"
 
-    Private Shared Function Temp(ByVal text As String) As String
+    Friend Shared Function Temp(ByVal text As String) As String
         Dim path As String = IO.Path.GetTempFileName()
         IO.File.WriteAllText(path, text)
         Return path
