@@ -73,7 +73,9 @@ Public Class MainForm
 
   Private Sub T_AutoScan_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles T_AutoScan.Tick
     'Fire auto scan even
-    B_ScanNow_Click(Nothing, Nothing)
+    If Worker.CurrentThreads = 0 Then
+      B_ScanNow_Click(Nothing, Nothing)
+    End If
   End Sub
 
   Private Sub T_ResetProgress_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles T_ResetProgress.Tick
@@ -313,9 +315,7 @@ Public Class MainForm
 
     If oItem Is Nothing Then
       MsgBox("Can't find list view item")
-    End If
-
-    If PortChecker.Success = True Then
+    ElseIf PortChecker.Success = True Then
       'Port is open
       oItem.SubItems("Status").Text = "Ok"
       ' The sub items are looked up by the names "Status", "Open" and "Close", so those names must

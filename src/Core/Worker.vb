@@ -23,7 +23,8 @@ Public Class Worker
     Public Shared ReadOnly Property Progress As Integer
         Get
             ' Gives the percentage of the current list that is done. For example, 3 of 8 is 37.5,
-            ' which CInt rounds to 38.
+            ' which CInt rounds to 38. With no list queued it is 0.
+            If iTotal = 0 Then Return 0
             Return CInt((iCompleted / iTotal) * 100)
         End Get
     End Property

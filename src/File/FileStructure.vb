@@ -89,13 +89,13 @@ Public Class SaveLoad
             While Not In_file.EndOfStream
                 Line = In_file.ReadLine.Trim
                 Select Case Line
-                    ' Only an empty line or a line that is exactly "#" is skipped. "# note" is
-                    ' parsed like any other line.
                     Case "", "#"
                         ' Blank and comment lines
                     Case _
                         Else
-                        If Line.StartsWith("[") And Line.EndsWith("]") Then
+                        If Line.StartsWith("#") Then
+                            ' A comment line with text, such as "# note"
+                        ElseIf Line.StartsWith("[") And Line.EndsWith("]") Then
                             ' "[web1]" gives the header "web1".
                             CurrentItem = New FileItem(Line.Substring(1, Line.Length - 2))
                             NewStructure.Items.Add(CurrentItem)
@@ -103,9 +103,9 @@ Public Class SaveLoad
                             If CurrentItem Is Nothing Then
                                 Throw New FileFormatexception("Item before header at """ & Line & """")
                             End If
-                            ' "Port=80" gives Port and 80, with no trimming around "=". A value
-                            ' that contains "=" has more than two parts and is rejected.
-                            Dim parts() As String = Line.Split("=")
+                            ' "Port=80" gives Port and 80, with no trimming around "=". Only the
+                            ' first "=" splits, so "Group=a=b" gives Group and a=b.
+                            Dim parts() As String = Line.Split("=".ToCharArray, 2)
                             If parts.Length <> 2 Then
                                 Throw New FileFormatexception("Invalid line """ & Line & """")
                             End If
@@ -172,7 +172,7 @@ Public Class SaveLoad
                         Case "WebBrowser"
                             FindOrAddPort(CurrentItem, "80", False)
                         Case "vnc"
-                            FindOrAddPort(CurrentItem, "8080", False)
+                            FindOrAddPort(CurrentItem, "5900", False)
                     End Select
                 ElseIf sTag = "WebBrowserUrl" Then
                     sFullhost = Net.PortCheck.StripHttp(GetInnerTag(Line))

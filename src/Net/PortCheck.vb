@@ -70,8 +70,8 @@ Public Class PortCheck
             Return iPort
         End Get
         Set(value As Integer)
-            ' Accepted range is 1 to 65534.
-            If value < 1 Or value > 65534 Then Throw New ArgumentException("Invalid Port")
+            ' Accepted range is 1 to 65535.
+            If value < 1 Or value > 65535 Then Throw New ArgumentException("Invalid Port")
             iPort = value
             If Not oIP Is Nothing Then
                 oTarget = New IPEndPoint(oIP, value)
@@ -94,15 +94,15 @@ Public Class PortCheck
     Public Property Enabled() As Boolean
 
     Public Sub TestSync()
-        ' Tested is set before connecting and stays True even if Connect throws something other
-        ' than SocketException. In that case Completed is not raised.
+        ' Tested is set before connecting. Any failure to connect, a missing address or port
+        ' included, reports the port as closed.
         Tested = True
         Dim cli As New TcpClient
         Try
             ' This blocks the calling thread until the connection succeeds or fails.
             cli.Connect(oTarget)
             bOpen = True
-        Catch ex As System.Net.Sockets.SocketException
+        Catch ex As Exception
             bOpen = False
         Finally
             cli.Close()
@@ -114,13 +114,12 @@ Public Class PortCheck
     Public Event Completed(sender As PortCheck, result As Boolean)
 
     Public Shared Function IsNumericIP(ByVal text As String) As Boolean
-        ' Only the end of the text is anchored.
-        Dim rx As New System.Text.RegularExpressions.Regex("\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}$")
+        Dim rx As New System.Text.RegularExpressions.Regex("^\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}$")
         Return rx.IsMatch(text)
     End Function
 
     Public Shared Function IsNumericIPwithPort(ByVal text As String) As Boolean
-        Dim rx As New System.Text.RegularExpressions.Regex("\d{1,3}\.\d{1,3}\.\d{1,3}:\d{1,5}$")
+        Dim rx As New System.Text.RegularExpressions.Regex("^\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}:\d{1,5}$")
         Return rx.IsMatch(text)
     End Function
 

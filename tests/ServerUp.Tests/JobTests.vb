@@ -130,12 +130,15 @@ Public Class JobTests
             Sub(f)
                 TypeServer(f, "alpha", "127.0.0.1", "18080", "web")
                 f.B_Save.PerformClick()
+                TypeServer(f, "beta", "127.0.0.1", "18081", "a=b")
+                f.B_Save.PerformClick()
                 f.LV_WorkList.Items(0).Checked = False
                 f.B_SaveConfig.PerformClick()
             End Sub)
         WithForm(Nothing,
             Sub(f)
-                Assert.Equal(1, f.LV_WorkList.Items.Count)
+                Assert.Equal(2, f.LV_WorkList.Items.Count)
+                Assert.Equal("a=b", f.LV_WorkList.Items(1).SubItems(3).Text)
                 Dim row As ListViewItem = f.LV_WorkList.Items(0)
                 Assert.False(row.Checked)
                 Assert.Equal({"alpha", "127.0.0.1", "18080", "web"},
@@ -181,13 +184,19 @@ Public Class JobTests
 
     <Fact>
     Public Sub TestTheSelectedServer()
-        WithForm(Entry("one", FreePort()) & Entry("two", FreePort()),
+        WithForm(Entry("one", FreePort()) & Entry("two", FreePort()) & "[no port]" & vbCrLf & "IP=127.0.0.1" & vbCrLf,
             Sub(f)
                 f.LV_WorkList.Items(1).Selected = True
                 f.B_TestServer.PerformClick()
                 Pump(Function() f.B_TestServer.Enabled)
                 Assert.Equal("?", f.LV_WorkList.Items(0).SubItems(4).Text)
                 Assert.Equal("Fail", f.LV_WorkList.Items(1).SubItems(4).Text)
+                ' A row with no port, as an imported connection of another type gives, fails too.
+                f.LV_WorkList.Items(1).Selected = False
+                f.LV_WorkList.Items(2).Selected = True
+                f.B_TestServer.PerformClick()
+                Pump(Function() f.B_TestServer.Enabled)
+                Assert.Equal("Fail", f.LV_WorkList.Items(2).SubItems(4).Text)
             End Sub)
     End Sub
 

@@ -38,8 +38,8 @@ Public Class RuleTests
         Assert.Equal("IP=1.2.3.4", loaded.Items.Single().Items.Single().toString())
         Dim before As Exception = Assert.ThrowsAny(Of Exception)(Function() LoadText("IP=1.2.3.4"))
         Assert.Equal("Item before header at ""IP=1.2.3.4""", before.Message)
-        Dim twoEquals As Exception = Assert.ThrowsAny(Of Exception)(Function() LoadText("[a]" & vbCrLf & "IP=1.2.3.4=5"))
-        Assert.Equal("Invalid line ""IP=1.2.3.4=5""", twoEquals.Message)
+        Dim noEquals As Exception = Assert.ThrowsAny(Of Exception)(Function() LoadText("[a]" & vbCrLf & "IP"))
+        Assert.Equal("Invalid line ""IP""", noEquals.Message)
     End Sub
 
     <Fact>
@@ -49,7 +49,7 @@ Public Class RuleTests
             String.Join(" ", i.Items.Where(Function(x) x.Name <> "Enabled").OrderBy(Function(x) x.Name).Select(Function(x) x.toString())))
         Assert.Equal({"rdp Group=Web & DB IP=127.0.0.1 Port=3389",
                       "web Group=g IP=127.0.0.2 Port=8443",
-                      "vnc Group=g IP=127.0.0.3 Port=8080",
+                      "vnc Group=g IP=127.0.0.3 Port=5900",
                       "rdp2 Group=g IP=127.0.0.4 Port=3390",
                       "web2 Group=g IP=127.0.0.5 Port=80"}, found.ToArray())
         Dim broken As Exception = Assert.ThrowsAny(Of Exception)(Function() New SaveLoad().Import(Temp("<Name>x</Name>")))
@@ -60,8 +60,9 @@ Public Class RuleTests
     Public Sub PortCheckRefusesBadInput()
         Dim pc As New PortCheck
         Assert.Throws(Of ArgumentException)(Sub() pc.IPString = "1.2.3.256")
+        Assert.Throws(Of ArgumentException)(Sub() pc.IPString = "1.2.3.4.5")
         Assert.Throws(Of ArgumentException)(Sub() pc.Port = 0)
-        Assert.Throws(Of ArgumentException)(Sub() pc.Port = 65535)
+        Assert.Throws(Of ArgumentException)(Sub() pc.Port = 65536)
         Assert.Throws(Of ArgumentException)(Sub() pc.Name = New String("n"c, 256))
         Assert.Throws(Of ArgumentException)(Sub() pc.Group = New String("g"c, 51))
     End Sub
