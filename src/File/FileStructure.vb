@@ -89,12 +89,12 @@ Public Class SaveLoad
             While Not In_file.EndOfStream
                 Line = In_file.ReadLine.Trim
                 Select Case Line
-                    Case "", "#"
-                        ' Blank and comment lines
+                    Case ""
+                        ' Blank lines
                     Case _
                         Else
                         If Line.StartsWith("#") Then
-                            ' A comment line with text, such as "# note"
+                            ' Comment lines, "#" alone or "# note"
                         ElseIf Line.StartsWith("[") And Line.EndsWith("]") Then
                             ' "[web1]" gives the header "web1".
                             CurrentItem = New FileItem(Line.Substring(1, Line.Length - 2))
