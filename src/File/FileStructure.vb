@@ -91,8 +91,7 @@ Public Class SaveLoad
                 Select Case Line
                     Case ""
                         ' Blank lines
-                    Case _
-                        Else
+                    Case Else
                         If Line.StartsWith("#") Then
                             ' Comment lines, "#" alone or "# note"
                         ElseIf Line.StartsWith("[") And Line.EndsWith("]") Then
