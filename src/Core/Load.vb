@@ -76,12 +76,12 @@ Public Class Load
         Loop While pos <= Load.ListViewColumns - 1
         ' These names are the keys that UpdateListViewItemFromPortChecker looks up by. Index 4 is
         ' Status because Status is the fifth column added.
-        lvi.SubItems(1).Name = Load.IP
-        lvi.SubItems(2).Name = Load.PORT
-        lvi.SubItems(3).Name = Load.GROUP
-        lvi.SubItems(5).Name = Load.OPEN
-        lvi.SubItems(6).Name = Load.CLOSED
-        lvi.SubItems(4).Name = Load.STATUS
+        lvi.SubItems(ListViewColumnHeaders.IP).Name = Load.IP
+        lvi.SubItems(ListViewColumnHeaders.Port).Name = Load.PORT
+        lvi.SubItems(ListViewColumnHeaders.Group).Name = Load.GROUP
+        lvi.SubItems(ListViewColumnHeaders.Open).Name = Load.OPEN
+        lvi.SubItems(ListViewColumnHeaders.Closed).Name = Load.CLOSED
+        lvi.SubItems(ListViewColumnHeaders.Status).Name = Load.STATUS
         UpdateListViewItemFromPortChecker(lvi, prtck)
     End Sub
 
